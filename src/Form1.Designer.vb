@@ -1,5 +1,21 @@
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()>
 Partial Class Form1
     Inherits System.Windows.Forms.Form
+
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()>
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
 
     <System.Diagnostics.DebuggerStepThrough()>
     Private Sub InitializeComponent()
@@ -822,4 +838,71 @@ Partial Class Form1
         Me.ResumeLayout(False)
 
     End Sub
+
+    Friend WithEvents Timer1 As System.Windows.Forms.Timer
+    Friend WithEvents PanelMenu As System.Windows.Forms.Panel
+    Friend WithEvents btnSupport As System.Windows.Forms.Button
+    Friend WithEvents btnPayment As System.Windows.Forms.Button
+    Friend WithEvents grpLicense As System.Windows.Forms.GroupBox
+    Friend WithEvents lblExpire As System.Windows.Forms.Label
+    Friend WithEvents lblLoginId As System.Windows.Forms.Label
+    Friend WithEvents lblExpireTitle As System.Windows.Forms.Label
+    Friend WithEvents lblLoginTitle As System.Windows.Forms.Label
+    Friend WithEvents btnSettingsPage As System.Windows.Forms.RadioButton
+    Friend WithEvents btnGroupsPage As System.Windows.Forms.RadioButton
+    Friend WithEvents btnHomePage As System.Windows.Forms.RadioButton
+    Friend WithEvents lblProgramSub As System.Windows.Forms.Label
+    Friend WithEvents lblProgramName As System.Windows.Forms.Label
+    Friend WithEvents Panel_Home As System.Windows.Forms.Panel
+    Friend WithEvents grpRunOptions As System.Windows.Forms.GroupBox
+    Friend WithEvents lblRepeatHint As System.Windows.Forms.Label
+    Friend WithEvents nudRepeatCount As System.Windows.Forms.NumericUpDown
+    Friend WithEvents chkInfiniteLoop As System.Windows.Forms.CheckBox
+    Friend WithEvents lblGroupDelay As System.Windows.Forms.Label
+    Friend WithEvents nudGroupDelay As System.Windows.Forms.NumericUpDown
+    Friend WithEvents lblSendDelay As System.Windows.Forms.Label
+    Friend WithEvents nudSendDelay As System.Windows.Forms.NumericUpDown
+    Friend WithEvents btnStart As System.Windows.Forms.Button
+    Friend WithEvents lblLogTitle As System.Windows.Forms.Label
+    Friend WithEvents LOG_LIST As System.Windows.Forms.ListBox
+    Friend WithEvents Panel_Groups As System.Windows.Forms.Panel
+    Friend WithEvents grpSource As System.Windows.Forms.GroupBox
+    Friend WithEvents btnRefreshDialogs As System.Windows.Forms.Button
+    Friend WithEvents cboSourceMessage As System.Windows.Forms.ComboBox
+    Friend WithEvents lblSourceMessage As System.Windows.Forms.Label
+    Friend WithEvents cboSourceChat As System.Windows.Forms.ComboBox
+    Friend WithEvents lblSourceChat As System.Windows.Forms.Label
+    Friend WithEvents grpFolderEdit As System.Windows.Forms.GroupBox
+    Friend WithEvents btnMoveDown As System.Windows.Forms.Button
+    Friend WithEvents btnMoveUp As System.Windows.Forms.Button
+    Friend WithEvents btnDeleteGroup As System.Windows.Forms.Button
+    Friend WithEvents btnUpdateGroup As System.Windows.Forms.Button
+    Friend WithEvents btnAddGroup As System.Windows.Forms.Button
+    Friend WithEvents chkLeaveOnFailure As System.Windows.Forms.CheckBox
+    Friend WithEvents txtFolderLink As System.Windows.Forms.TextBox
+    Friend WithEvents lblFolderLink As System.Windows.Forms.Label
+    Friend WithEvents txtGroupName As System.Windows.Forms.TextBox
+    Friend WithEvents lblGroupName As System.Windows.Forms.Label
+    Friend WithEvents lvGroups As System.Windows.Forms.ListView
+    Friend WithEvents colOrder As System.Windows.Forms.ColumnHeader
+    Friend WithEvents colName As System.Windows.Forms.ColumnHeader
+    Friend WithEvents colRooms As System.Windows.Forms.ColumnHeader
+    Friend WithEvents colLeaveFail As System.Windows.Forms.ColumnHeader
+    Friend WithEvents colStatus As System.Windows.Forms.ColumnHeader
+    Friend WithEvents colLink As System.Windows.Forms.ColumnHeader
+    Friend WithEvents Panel_Setting As System.Windows.Forms.Panel
+    Friend WithEvents grpTelegram As System.Windows.Forms.GroupBox
+    Friend WithEvents btnTelegramApi As System.Windows.Forms.Button
+    Friend WithEvents btnImportSession As System.Windows.Forms.Button
+    Friend WithEvents btnClearSession As System.Windows.Forms.Button
+    Friend WithEvents lblSessionStatus As System.Windows.Forms.Label
+    Friend WithEvents lblTelegramStatus As System.Windows.Forms.Label
+    Friend WithEvents btnTelegramLogin As System.Windows.Forms.Button
+    Friend WithEvents txtPhone As System.Windows.Forms.TextBox
+    Friend WithEvents lblPhone As System.Windows.Forms.Label
+    Friend WithEvents txtApiHash As System.Windows.Forms.TextBox
+    Friend WithEvents lblApiHash As System.Windows.Forms.Label
+    Friend WithEvents txtApiId As System.Windows.Forms.TextBox
+    Friend WithEvents lblApiId As System.Windows.Forms.Label
+    Friend WithEvents lblSettingsNotice As System.Windows.Forms.Label
 End Class
