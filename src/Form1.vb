@@ -337,7 +337,7 @@ Partial Public Class Form1
         Return Path.GetFullPath(_appConfig.ActiveSessionPath)
     End Function
 
-    ' Nothing checks the active session file.
+    ' With Nothing, checks the active session file.
     Private Function HasUsableSessionFile(sessionPath As String) As Boolean
         If String.IsNullOrWhiteSpace(sessionPath) Then sessionPath = GetActiveSessionPath()
         Return sessionPath <> "" AndAlso File.Exists(sessionPath) AndAlso New FileInfo(sessionPath).Length > 0
@@ -764,16 +764,14 @@ Partial Public Class Form1
             End If
         Catch ex As OperationCanceledException
             group.LastStatus = "중지됨"
-            SaveGroups()
-            RefreshGroupList()
             Throw
         Catch ex As Exception
             group.LastStatus = "오류"
             LOG($"[폴더 FAIL] {group.Name} : {ex.Message}")
+        Finally
+            SaveGroups()
+            RefreshGroupList()
         End Try
-
-        SaveGroups()
-        RefreshGroupList()
     End Function
 
 End Class
