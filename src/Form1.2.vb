@@ -145,8 +145,11 @@ Partial Public Class Form1
                     usesZipArchive = True
 
                     ' Leaving here runs the Finally and re-enables the buttons. The config has not
-                    ' been changed yet, so nothing needs restoring.
-                    If String.IsNullOrWhiteSpace(selectedSessionPath) Then Return
+                    ' been changed yet, so nothing needs restoring, but the old client is gone.
+                    If String.IsNullOrWhiteSpace(selectedSessionPath) Then
+                        lblTelegramStatus.Text = "Telegram : 세션 불러오기 실패"
+                        Return
+                    End If
                 Else
                     ValidateSessionSourceFile(selectedSourcePath)
                     selectedSessionPath = Path.GetFullPath(selectedSourcePath)

@@ -145,6 +145,8 @@ Partial Public Class Form1
 
             ' All offsets are zero, so this fetches at most 200 messages starting from the latest.
             Dim history = Await _client.Messages_GetHistory(selChat.Peer, 0, DateTime.MinValue, 0, 200, 0, 0, 0L)
+            ' Another chat was chosen meanwhile: its own load fills the list, so this one drops.
+            If cboSourceChat.SelectedItem IsNot selChat Then Exit Function
 
             Dim hType = history.GetType()
             Dim iMessages = DirectCast(hType.GetField("messages").GetValue(history), IEnumerable)

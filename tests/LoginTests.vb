@@ -134,13 +134,14 @@ Public Class LoginTests
             Dim empty = Path.ChangeExtension(other, ".zip")
             ZipFile.Open(empty, ZipArchiveMode.Create).Dispose()
 
+            ui.ImportSession(empty)
+            Assert.Equal("세션 불러오기 | ZIP 파일 안에 .session 파일이 없습니다.", ui.Dialogs.Last())
+            Assert.Equal("Telegram : 세션 불러오기 실패", ui.Form.lblTelegramStatus.Text)
+            Assert.Equal(before, ui.Form.lblSessionStatus.Text)
+
             ui.ImportSession(other)
             Assert.Equal("Telegram : 세션 로그인 실패", ui.Form.lblTelegramStatus.Text)
             Assert.StartsWith("세션 로그인 실패 | 선택한 세션으로 로그인하지 못했습니다.", ui.Dialogs.Last())
-            Assert.Equal(before, ui.Form.lblSessionStatus.Text)
-
-            ui.ImportSession(empty)
-            Assert.Equal("세션 불러오기 | ZIP 파일 안에 .session 파일이 없습니다.", ui.Dialogs.Last())
             Assert.Equal(before, ui.Form.lblSessionStatus.Text)
 
             ui.Restart()

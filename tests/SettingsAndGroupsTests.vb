@@ -22,6 +22,13 @@ Public Class SettingsAndGroupsTests
             ui.WaitUntil(Function() ui.Form.cboSourceMessage.Items.Count = 2)
             Assert.Equal("[그룹] 동네 친구들 (ID:2001)", ui.Form.cboSourceChat.Text)
             Assert.Equal("[미디어] 사진 공유합니다", ui.Form.cboSourceMessage.Text)
+
+            ' Two quick changes: only the chat chosen last fills the message list.
+            ui.Form.cboSourceChat.SelectedIndex = 1
+            ui.Form.cboSourceChat.SelectedIndex = 4
+            Dim settled = DateTime.Now.AddSeconds(1)
+            ui.WaitUntil(Function() DateTime.Now > settled)
+            Assert.Equal({"[텍스트] 다음 스터디는 목요일입니다."}, ui.Form.cboSourceMessage.Items.Cast(Of Object)().Select(Function(i) i.ToString()))
         End Using
     End Sub
 
