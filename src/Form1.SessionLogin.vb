@@ -10,8 +10,6 @@ Imports TL
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
 
-#Region "Generated Codes"
-
     ''' <summary>
     ''' Reports failure by returning False and setting _lastTelegramLoginError rather than throwing.
     ''' With allowInteractiveLogin False it only reuses the saved session and never falls through to
@@ -103,7 +101,7 @@ Partial Public Class Form1
     End Function
 
     ' ==========================================
-    ' 2. Telegram : 기존 세션 .session/.session.zip 불러오기 + 확인
+    ' Telegram : 기존 세션 .session/.session.zip 불러오기 + 확인
     ' ==========================================
 
     Private Async Sub btnImportSession_Click(sender As Object, e As EventArgs) Handles btnImportSession.Click
@@ -264,12 +262,8 @@ Partial Public Class Form1
         End Using
     End Sub
 
-#End Region
-
-#Region "Generated Codes2"
-
     ' ==========================================
-    ' 7. Telegram : [폴더 → 그룹] / Refresh
+    ' Telegram : [폴더 → 그룹] / Refresh
     ' ==========================================
     Private Async Sub btnRefreshDialogs_Click(sender As Object, e As EventArgs) Handles btnRefreshDialogs.Click
         ' The dialog list can only be loaded through a connected client.
@@ -281,7 +275,5 @@ Partial Public Class Form1
 
         Await LoadDialogsAsync()
     End Sub
-
-#End Region
 
 End Class
