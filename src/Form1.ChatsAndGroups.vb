@@ -1,13 +1,5 @@
-Imports System.ComponentModel
 Imports System.Threading
-Imports System.Drawing.Drawing2D
-Imports Newtonsoft.Json
-Imports Newtonsoft.Json.Linq
-Imports WTelegram
 Imports TL
-Imports System.Web
-Imports System.Net.Sockets
-Imports System.Text.RegularExpressions
 
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form

@@ -1,11 +1,5 @@
-Imports System.Drawing.Drawing2D
-Imports System.Windows.Forms.VisualStyles
 Imports System.IO
-Imports System.Web
-Imports Newtonsoft.Json
-Imports Newtonsoft.Json.Linq
 Imports WTelegram
-Imports TL
 
 Partial Public Class Form1
     Inherits System.Windows.Forms.Form
