@@ -47,16 +47,14 @@ Partial Public Class Form1
                     ' Channels and users need their access hash to be addressed. Basic groups
                     ' (InputPeerChat) need only the id.
                     p = New InputPeerChannel(GetId(ch), GetAccessHash(ch))
-                    Dim chTitle = SafeStringMember(ch, "title")
-                    title = $"[채널/그룹] {chTitle} (ID:{GetId(ch)})"
+                    title = $"[채널/그룹] {SafeStringMember(ch, "title")} (ID:{GetId(ch)})"
                 ElseIf TypeOf peer Is PeerChat Then
                     Dim pc = CType(peer, PeerChat)
                     Dim ch = TryCast(chats(pc.chat_id), TL.Chat)
                     If ch Is Nothing Then Continue For
 
                     p = New InputPeerChat(GetId(ch))
-                    Dim chTitleChat = SafeStringMember(ch, "title")
-                    title = "[그룹] " & chTitleChat & " (ID:" & GetId(ch).ToString() & ")"
+                    title = "[그룹] " & SafeStringMember(ch, "title") & " (ID:" & GetId(ch).ToString() & ")"
                 ElseIf TypeOf peer Is PeerUser Then
                     Dim pu = CType(peer, PeerUser)
                     Dim u = TryCast(users(pu.user_id), TL.User)
@@ -147,7 +145,7 @@ Partial Public Class Form1
                 Dim msg = TryCast(mObj, TL.Message)
                 If msg Is Nothing Then Continue For
 
-                Dim msgText As String = (If(msg.message, "").Trim())
+                Dim msgText As String = If(msg.message, "").Trim()
                 Dim msgId As Integer = GetTLMessageId(msg)
 
                 If msg.media Is Nothing Then
